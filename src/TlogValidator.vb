@@ -494,9 +494,9 @@ Public Class TlogValidator
 									isFirstLine = True
 								Else
 									' trailer missing
-									' reset remainingRecords to a comfortable number so not to 
-									' trigger the unexpected trailer
-									remainingRecords = 256
+									mErrorMessage = "Expected transaction trailer at record #" & mRecordCount.ToString & "."
+									reader.Close()
+									Return False
 								End If
 							Else
 								' not end of tran, check for trailer

@@ -82,7 +82,7 @@ Public Class ValidateTlogsTests
 	<InlineData(ArsHeader & "01 99", "Invalid record count 1 at record #1.")>
 	<InlineData(ArsHeader & "03 " & ArsHeader & "03 99", "Unexpected transaction header at record #2.")>
 	<InlineData(ArsHeader & "03 99 99", "Unexpected transaction trailer at record #2.")>
-	<InlineData(ArsHeader & "02 20", "Expected transaction trailer before end-of-file.")>
+	<InlineData(ArsHeader & "03 20", "Expected transaction trailer before end-of-file.")>
 	Public Sub ArsRules(ByVal records As String, ByVal expectedError As String)
 		Assert.Equal(expectedError, validationError(TlogFormat.ARS, "Tlog01234.dat", ars(records)))
 	End Sub
