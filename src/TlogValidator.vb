@@ -335,8 +335,6 @@ Public Class TlogValidator
 							End If
 						End If
 					End If
-
-					Exit Try
 				Catch
 					mErrorMessage = "Record #" & mRecordCount.ToString & " is corrupt."
 					reader.Close()
@@ -509,8 +507,6 @@ Public Class TlogValidator
 							End If
 						End If
 					End If
-
-					Exit Try
 				Catch
 					mErrorMessage = "Record #" & mRecordCount.ToString & " is corrupt."
 					reader.Close()
