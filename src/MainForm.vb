@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.ComponentModel
 Imports CA.Common.FileSystem
 
 ''' <summary>

@@ -463,7 +463,6 @@ Public Class TlogValidator
 							End If
 
 							' initialize tran validation variables
-							Dim lastHeaderRecord As Integer = mRecordCount
 							' subsequent records in transaction should equal one less than the 
 							' preceding record count
 							' then subtract one since we have passed the header
@@ -558,7 +557,7 @@ Public Class TlogValidator
 			Select Case thisChar
 				Case "0"c To "9"c
 					' numeric character, append to storeNumber
-					storeNumber += CType(thisChar, String)
+					storeNumber += thisChar
 				Case "."c
 					' reached filename.extension, exit loop
 					Exit For
