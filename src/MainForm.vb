@@ -6,10 +6,10 @@ Imports CA.Common.FileSystem
 ''' </summary>
 Public Class MainForm
 
+	Private mTlogFileSpec As String
 	''' <summary>
 	''' These counters are never reset, so their totals add up across repeated validations.
 	''' </summary>
-	Private mTlogFileSpec As String
 	Private mGoodTlogCount As Integer
 	Private mBadTlogCount As Integer
 	Private mGoodRecordCount As Integer
